@@ -31,6 +31,7 @@ Public Class CReg
             If key Is Nothing Then Throw New System.Exception("La Key del registro no existe")
 
             Value = key.GetValue(ValueName)
+            key.Close()
             ReadValue = True
 
         Catch ex As System.Exception
@@ -149,6 +150,7 @@ Public Class CReg
         ' Opening for writing means a key that exists but cannot be written reports False.
         Dim key As Microsoft.Win32.RegistryKey = ParentKey.OpenSubKey(SubKey, True)
         If key IsNot Nothing Then
+            key.Close()
             Return True
         End If
     End Function
