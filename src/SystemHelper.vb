@@ -74,8 +74,8 @@ Public Class SystemHelper
 
     Public Function DefaultPrinterInfo() As String
         ' A new PrinterSettings starts on the system default printer.
-        Dim tempuser As New Printing.PrinterSettings()
-        Return tempuser.PrinterName
+        Dim settings As New Printing.PrinterSettings()
+        Return settings.PrinterName
     End Function
 
     ''' <summary>
